@@ -166,17 +166,17 @@ Partial Public Class Form1
             MsgBox("Banka Seçiniz.")
         Else
             If RadioButton1.Checked Then
-                rstclass.kredi(listBox3.SelectedIndex, textBox2.Text, cekimturu.TekCekim, TextBox3.Text)
+                rstclass.kredi(listBox3.SelectedIndex, textBox2.Text, cekimturu.Satıs, TextBox3.Text)
             End If
             If RadioButton2.Checked Then
-                rstclass.kredi(listBox3.SelectedIndex, textBox2.Text, cekimturu.TaksitliCekim, TextBox3.Text)
+                rstclass.kredi(listBox3.SelectedIndex, textBox2.Text, cekimturu.TaksitliSatis, TextBox3.Text)
             End If
             If RadioButton3.Checked Then
-                rstclass.kredi(listBox3.SelectedIndex, textBox2.Text, cekimturu.TekIade, TextBox3.Text)
+                rstclass.kredi(listBox3.SelectedIndex, textBox2.Text, cekimturu.CihazTanimli, TextBox3.Text)
 
             End If
             If RadioButton4.Checked Then
-                rstclass.kredi(listBox3.SelectedIndex, textBox2.Text, cekimturu.TaksitliIade, TextBox3.Text)
+                rstclass.kredi(listBox3.SelectedIndex, textBox2.Text, cekimturu.Puan, TextBox3.Text)
 
             End If
         End If
@@ -198,7 +198,7 @@ Partial Public Class Form1
             NotifyIcon1.Icon = My.Resources.yk_off
             Exit Sub
         End If
-        rstclass.ZRapor(ecrpassword)
+        rstclass.Okcislem(ecrpassword, "ZRapor", "")
     End Sub
 
     Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -206,7 +206,7 @@ Partial Public Class Form1
             NotifyIcon1.Icon = My.Resources.yk_off
             Exit Sub
         End If
-        rstclass.SonFisKopya(ecrpassword, TextBox5.Text, TextBox4.Text)
+        rstclass.Okcislem(ecrpassword, "SonFisKopya", "(#)" & TextBox5.Text & "(#)" & TextBox4.Text)
     End Sub
 
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -245,7 +245,7 @@ Partial Public Class Form1
             NotifyIcon1.Icon = My.Resources.yk_off
             Exit Sub
         End If
-        If rstclass.DigerOdeme(TextBox14.Text, DigerOdemeTuru.Cek, "") Then
+        If rstclass.DigerOdeme(TextBox14.Text, DigerOdemeTuru.PAYMENT_CEK, "") Then
 
         End If
     End Sub
@@ -255,7 +255,7 @@ Partial Public Class Form1
             NotifyIcon1.Icon = My.Resources.yk_off
             Exit Sub
         End If
-        If rstclass.DigerOdeme(TextBox14.Text, DigerOdemeTuru.Voucher, "") Then
+        If rstclass.DigerOdeme(TextBox14.Text, DigerOdemeTuru.PAYMENT_YEMEKCEKI, "") Then
         End If
 
     End Sub
@@ -265,7 +265,7 @@ Partial Public Class Form1
             NotifyIcon1.Icon = My.Resources.yk_off
             Exit Sub
         End If
-        If rstclass.DigerOdeme(TextBox14.Text, DigerOdemeTuru.CariHesapTahsilat, "") Then
+        If rstclass.DigerOdeme(TextBox14.Text, DigerOdemeTuru.PAYMENT_ACIK_HESAP, "") Then
         End If
     End Sub
 
@@ -461,7 +461,7 @@ Partial Public Class Form1
                     NotifyIcon1.Icon = My.Resources.yk_off
                     Exit Sub
                 End If
-                rstclass.SonFisKopya(ecrpassword, Split(value, "|")(1), Split(value, "|")(2))
+                rstclass.Okcislem(ecrpassword, "SonFisKopya", "(#)" & Split(value, "|")(1) & "(#)" & Split(value, "|")(2))
             End If
 
             If Split(value, "|")(0) = "ZRapor" Then
@@ -469,7 +469,7 @@ Partial Public Class Form1
                     NotifyIcon1.Icon = My.Resources.yk_off
                     Exit Sub
                 End If
-                rstclass.ZRapor(ecrpassword)
+                rstclass.Okcislem(ecrpassword, "ZRapor", "")
             End If
             If Split(value, "|")(0) = "Cekmeceac" Then
                 If rstclass.CihazEsleme = False Then

@@ -287,12 +287,12 @@ Partial Public Class Form1
             Superscsession.Send("AlertMessage|" & MesajStr & "|")
             Return ""
         Else
-            If mesajtip = RstPairingClass.MesajTipi.Evet_Hayir Then
+            If mesajtip = RstPairingClass.MesajTipi.EvetHayir Then
                 ' Style 4 is Yes/No. "1" tells the device the question was confirmed.
                 If MsgBox(MesajStr, 4) = MsgBoxResult.Yes Then Return "1"
             End If
 
-            If mesajtip = RstPairingClass.MesajTipi.Tamam_IptalMesajı Then
+            If mesajtip = RstPairingClass.MesajTipi.TamamCikis Then
                 ' Style 1 is OK/Cancel. Only OK returns "1".
                 If MsgBox(MesajStr, 1) = MsgBoxResult.Ok Then Return "1"
             End If

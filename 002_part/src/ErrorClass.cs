@@ -1,4 +1,3 @@
-using eSCAD.SDK;
 
 class ErrorClass
 {
