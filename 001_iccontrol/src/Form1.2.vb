@@ -310,7 +310,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub TextBox9_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        If (e.KeyChar <> ChrW(Keys.Back)) And "0123456789,".IndexOf(e.KeyChar) = -1 Or (e.KeyChar = "," And TextBox12.Text.IndexOf(",") > 0) Then
+        If (e.KeyChar <> ChrW(Keys.Back)) And "0123456789,".IndexOf(e.KeyChar) = -1 Or (e.KeyChar = "," And TextBox9.Text.IndexOf(",") > 0) Then
             e.Handled = True
         End If
     End Sub
@@ -320,7 +320,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub TextBox10_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        If (e.KeyChar <> ChrW(Keys.Back)) And "0123456789,".IndexOf(e.KeyChar) = -1 Or (e.KeyChar = "," And TextBox12.Text.IndexOf(",") > 0) Then
+        If (e.KeyChar <> ChrW(Keys.Back)) And "0123456789,".IndexOf(e.KeyChar) = -1 Or (e.KeyChar = "," And TextBox10.Text.IndexOf(",") > 0) Then
             e.Handled = True
         End If
     End Sub
@@ -340,7 +340,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub TextBox3_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        If (e.KeyChar <> ChrW(Keys.Back)) And "123456789".IndexOf(e.KeyChar) = -1 Or (satirnotex.Text.Length = 2 And e.KeyChar <> ChrW(Keys.Back)) Then
+        If (e.KeyChar <> ChrW(Keys.Back)) And "123456789".IndexOf(e.KeyChar) = -1 Or (TextBox3.Text.Length = 2 And e.KeyChar <> ChrW(Keys.Back)) Then
             e.Handled = True
         End If
     End Sub

@@ -206,14 +206,23 @@ Partial Class Form1
         Me.dataGridView1.AllowUserToAddRows = False
         Me.dataGridView1.RowHeadersWidth = 24
         Me.dataGridView1.Columns.Add("Column1", "Barkod")
+        Me.dataGridView1.Columns(0).Width = 95
         Me.dataGridView1.Columns.Add("Column2", "Ürün Adı")
+        Me.dataGridView1.Columns(1).Width = 60
         Me.dataGridView1.Columns.Add("Column3", "Departman")
+        Me.dataGridView1.Columns(2).Width = 45
         Me.dataGridView1.Columns.Add("Column4", "-")
+        Me.dataGridView1.Columns(3).Width = 25
         Me.dataGridView1.Columns.Add("Column5", "Miktar")
+        Me.dataGridView1.Columns(4).Width = 40
         Me.dataGridView1.Columns.Add("Column6", "Birim")
+        Me.dataGridView1.Columns(5).Width = 40
         Me.dataGridView1.Columns.Add("Column7", "Fiyat")
+        Me.dataGridView1.Columns(6).Width = 45
         Me.dataGridView1.Columns.Add("Column8", "İndirim")
+        Me.dataGridView1.Columns(7).Width = 45
         Me.dataGridView1.Columns.Add("Column9", "İndirim Açıklaması")
+        Me.dataGridView1.Columns(8).Width = 60
         Me.GroupBox6.Controls.Add(Me.dataGridView1)
         '
         'Label1
