@@ -696,7 +696,6 @@ Partial Class Form1
         '
         Me.ClientSize = New System.Drawing.Size(1012, 720)
         Me.Name = "Form1"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "iccontrol - Yazar Kasa Kontrol"
         AddHandler Me.button1.Click, AddressOf Me.button1_Click
         AddHandler Me.button2.Click, AddressOf Me.button2_Click

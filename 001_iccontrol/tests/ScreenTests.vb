@@ -14,9 +14,7 @@ Public Class StartTests
     Public Sub TrayExit_ClosesTheProgramAndStopsTheServer()
         CType(GetType(Form1).GetProperty("ToolStripMenuItem1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), ToolStripMenuItem).PerformClick()
         Assert.True(form.IsDisposed)
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 37925)
-        listener.Start()
-        listener.Stop()
+        Assert.Throws(Of Net.Sockets.SocketException)(Sub() Call New Net.Sockets.TcpClient().Connect("127.0.0.1", 37925))
     End Sub
 End Class
 

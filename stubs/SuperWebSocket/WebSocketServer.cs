@@ -68,10 +68,15 @@ namespace SuperWebSocket
             return true;
         }
 
-        /// <summary>Listens on the configured address and port, at the root path.</summary>
+        /// <summary>
+        /// Listens on the configured address and port, at the root path; a restart may bind again at
+        /// once. A server already running is not started again.
+        /// </summary>
         public bool Start()
         {
+            if (server != null && server.IsListening) return false;
             server = new WebSocketSharp.Server.WebSocketServer(IPAddress.Parse(config.Ip), config.Port, false);
+            server.ReuseAddress = true;
             server.AddWebSocketService<Connection>("/", c => c.Owner = this);
             server.Start();
             return server.IsListening;
