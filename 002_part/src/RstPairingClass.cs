@@ -733,9 +733,8 @@ public class RstPairingClass
         MesajEvent("SatisGonder2");
         foreach (DataRow item in SatisData.Rows)
         {
-            // The limit check sums only the unit price column. Quantity and discount are not
-            // applied, so 3 × 10.00 counts as 10.00.
-            toplamtutar = toplamtutar + (double)item["fiyat"];
+            // The limit check sums each line's total: price times quantity, less its discount.
+            toplamtutar = toplamtutar + (double)item["fiyat"] * (double)item["miktar"] - (double)item["indirim"];
 
             // dep was stored zero-based by SatisEkle, so valid values are 0..11. This check
             // rejects only values outside 0..12.
@@ -773,14 +772,12 @@ public class RstPairingClass
                 {
                     UBarkod = row["barkod"].ToString();
                 }
-                // Quantity is sent by stripping separators from the double's text. 2 becomes 2,
-                // 2.5 becomes 25 and 1.25 becomes 125, so the device count depends on how many
-                // decimals the value prints with. Prices go through TutarDoubletoUint32Tostring
-                // and are always in hundredths.
-                MesajEvent("DepartmentSale" +UBarkod.ToString() + " - " + row["urunack"].ToString() + " - " + ((int)row["dep"]).ToString() + " - " + Convert.ToUInt32(row["miktar"].ToString().Replace(",", "").Replace(".", "")).ToString() + " - " + ((byte)row["birim"]).ToString() + " - " + TutarDoubletoUint32Tostring((double)row["fiyat"]) + " - " + row["indirimack"].ToString() + " - " + TutarDoubletoUint32Tostring((double)row["indirim"]));
+                // Quantity and prices go through TutarDoubletoUint32Tostring and are always in
+                // hundredths: 2.5 units are sent as 250.
+                MesajEvent("DepartmentSale" +UBarkod.ToString() + " - " + row["urunack"].ToString() + " - " + ((int)row["dep"]).ToString() + " - " + Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])).ToString() + " - " + ((byte)row["birim"]).ToString() + " - " + TutarDoubletoUint32Tostring((double)row["fiyat"]) + " - " + row["indirimack"].ToString() + " - " + TutarDoubletoUint32Tostring((double)row["indirim"]));
                 // Rows are sent in table order, one device call each. A false result leaves
                 // earlier lines on the device receipt and sets satisiptalbool.
-                bool boo = DepartmentSale(UBarkod, row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(row["miktar"].ToString().Replace(",", "").Replace(".", "")), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(),TutarDoubletoUint32Tostring((double)row["indirim"]));
+                bool boo = DepartmentSale(UBarkod, row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(),TutarDoubletoUint32Tostring((double)row["indirim"]));
                 if (boo == false)
                 {
                    satisiptalbool = true;
@@ -955,7 +952,7 @@ public class RstPairingClass
                 }
                 // Same per-row conversion as SatisGonder. The first failing line stops the loop
                 // and leaves the lines already sold on the open receipt.
-                bool boo = DepartmentSale(UBarkod,row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(row["miktar"].ToString().Replace(",", "").Replace(".", "")), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(), TutarDoubletoUint32Tostring((double)row["indirim"]));
+                bool boo = DepartmentSale(UBarkod,row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(), TutarDoubletoUint32Tostring((double)row["indirim"]));
                 if (boo == false)
                 {
                     satisiptalbool = true;
@@ -1037,7 +1034,8 @@ public class RstPairingClass
         stItem.unitType = unitType;
 
         stItem.pluPriceIndex = 0;
-        stItem.countPrecition = 0;
+        // miktar comes in as hundredths too, so 2.5 units arrive as 250.
+        stItem.countPrecition = 2;
 
         stItem.name = urunack;
         stItem.barcode = barkod;
@@ -1055,7 +1053,8 @@ public class RstPairingClass
         }
 
         // The sale is retried until the device returns something other than 0x081D. On that code
-        // the active transaction is closed and StartTicket opens a fresh one on the next pass.
+        // the active transaction is closed and StartTicket opens a fresh one on the next pass; a
+        // close that fails ends the sale with its code.
         while (true)
         {
             // StartTicket opens a transaction only when no handle is active. For every later line
@@ -1099,9 +1098,11 @@ public class RstPairingClass
                 returnCode = GMPSmartDLL.FP3_Close(CurrentInterface, trxHandle, 500000);
                 Logkayit("FP3_Close: " + returnCode.ToString() + " >>>> Satış İşlemi");
                 // The handle is cleared only when close succeeds. If close fails, the old handle
-                // stays and StartTicket will reuse it.
+                // stays, so the loop stops instead of selling into it again.
                 if (returnCode == (uint)EGmpLLErrReturnValues.GMP_OK)
                     DeleteTrxHandles(CurrentInterface, trxHandle);
+                else
+                    break;
             }
         }
 

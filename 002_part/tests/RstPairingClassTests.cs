@@ -117,7 +117,21 @@ public class SaleTests
         r.Rst.FisLimiti = 3;
         Assert.Equal("", r.Sell(2, 2));
         Assert.Equal(1, r.InvoiceAsked);
+        r.Rst.SatisClear();
+        r.Rst.SatisEkle("1", "A", 1, 2, EItemUnitTypes.Adet, 2, 0, "");
+        Assert.Equal("", r.Rst.SatisGonder());
+        Assert.Equal(2, r.InvoiceAsked);
         Assert.Empty(r.Tickets);
+    }
+
+    [Fact]
+    public void SatisGonder_SendsAFractionalQuantity()
+    {
+        var r = new Register();
+        r.Rst.SatisClear();
+        r.Rst.SatisEkle("1", "A", 1, 2.5, EItemUnitTypes.Adet, 10, 0, "");
+        Assert.Equal("", r.Rst.SatisGonder());
+        Assert.Equal(2500u, r.Ticket.TotalReceiptAmount);
     }
 
     [Fact]
@@ -138,12 +152,13 @@ public class SaleTests
         var r = new Register();
         r.Rst.SatisClear();
         r.Rst.SatisEkle("1", "A", 2, 1, EItemUnitTypes.Adet, 10, 0, "");
+        r.Rst.SatisEkle("1", "B", 2, 0.5, EItemUnitTypes.Adet, 10, 0, "");
         Assert.Equal("Müşteri TC Kimlik No yada Vergi Kimlik No Gerekli.",
             r.Rst.FaturaSatisGonder(RstPairingClass.FaturaTuru.EARSIV, "<1>A1", "", "", DateTime.Today));
         Assert.Empty(r.Tickets);
         Assert.Equal("", r.Rst.FaturaSatisGonder(RstPairingClass.FaturaTuru.EARSIV, "<1>A1", "12345678901", "", DateTime.Today));
         Assert.Contains("<FaturaTamam>", r.Messages);
-        Assert.Equal(1000u, r.Ticket.TotalReceiptAmount);
+        Assert.Equal(1500u, r.Ticket.TotalReceiptAmount);
     }
 
     [Fact]
@@ -188,6 +203,11 @@ public class SaleTests
         Assert.True(r.Rst.CariHesapTahsilat("Musteri", "12345678901", "", "B1", DateTime.Today, 25));
         r.Rst.aratoplam();
         Assert.Equal(2500u, r.Ticket.TotalReceiptAmount);
+        // A sale cannot join the unpaid collection receipt, nor close it: it stops.
+        var sale = System.Threading.Tasks.Task.Run(() => r.Sell(10));
+        Assert.True(sale.Wait(5000));
+        Assert.StartsWith("Satış Durduruldu.", sale.Result);
+        Assert.True(r.Rst.Nakit(25));
     }
 }
 

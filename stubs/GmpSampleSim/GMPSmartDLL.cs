@@ -202,8 +202,11 @@ namespace GmpSampleSim
             ST_ITEM sale = item;
             return WithTicket(iface, trx, ref ticket, (r, t) =>
             {
+                if (t.Type == (byte)TTicketType.TCariHesap) return Register.OtherTicketType;
                 if (sale.deptIndex >= (int)EDepartments.NR_OF_TOTAL_DEPARTMENTS) return Register.DepartmentNotFound;
-                long amount = (long)sale.amount * sale.count - (sale.promotion == null ? 0 : sale.promotion.amount);
+                // count has countPrecition decimals: 250 with precision 2 is 2.5 units.
+                long amount = (long)Math.Round((double)sale.amount * sale.count / Math.Pow(10, sale.countPrecition))
+                    - (sale.promotion == null ? 0 : sale.promotion.amount);
                 if (amount < 0) return Register.InvalidParameter;
                 t.Lines.Add(new SaleLine { Amount = (uint)amount });
                 return 0;

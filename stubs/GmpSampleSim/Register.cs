@@ -33,7 +33,7 @@ namespace GmpSampleSim
     internal class Register
     {
         // Codes the callers name as literals, then the stand-in's own.
-        public const uint Timeout = 0xF003, NotPaired = 61472, PaymentStands = 0x0815, HeaderAlreadyPrinted = 0x081E,
+        public const uint Timeout = 0xF003, NotPaired = 61472, PaymentStands = 0x0815, OtherTicketType = 0x081D, HeaderAlreadyPrinted = 0x081E,
             InvalidHandle = 0xF050, InvalidParameter = 0xF051, DepartmentNotFound = 0xF052, ItemNotFound = 0xF053,
             TicketEmpty = 0xF054, NotFullyPaid = 0xF055, RecordNotFound = 0xF056;
 
@@ -89,6 +89,7 @@ namespace GmpSampleSim
                 case Timeout: return "Cihaz Cevap Vermiyor";
                 case NotPaired: return "Eşleme Yapılmamış";
                 case PaymentStands: return "Önce Ödemeler İptal Edilmeli";
+                case OtherTicketType: return "Açık Fiş Satışa Uygun Değil";
                 case HeaderAlreadyPrinted: return "Fiş Başlığı Zaten Basıldı";
                 case InvalidHandle: return "Geçersiz İşlem";
                 case InvalidParameter: return "Geçersiz Parametre";
