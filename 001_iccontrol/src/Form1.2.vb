@@ -76,6 +76,7 @@ Partial Public Class Form1
 
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         dataGridView1.Rows.Clear()       'fiş ürünlerini sil
+        toplamtutar = 0
         textBox2.Text = "0"
         textBox2.Text = "0"
         TextBox14.Text = "0"
@@ -106,7 +107,7 @@ Partial Public Class Form1
         Else
             For i As Integer = 0 To dataGridView1.RowCount - 1 Step 1
                 If dataGridView1.Rows(i).Cells(1).Value <> "" Then
-                    toplamtutar = toplamtutar + (dataGridView1.Rows(i).Cells(5).Value - dataGridView1.Rows(i).Cells(6).Value)
+                    toplamtutar = toplamtutar + (dataGridView1.Rows(i).Cells(4).Value * dataGridView1.Rows(i).Cells(6).Value - dataGridView1.Rows(i).Cells(7).Value)
                 End If
             Next
 
@@ -136,12 +137,12 @@ Partial Public Class Form1
         Else
             For i As Integer = 0 To dataGridView1.RowCount - 1 Step 1
                 If dataGridView1.Rows(i).Cells(1).Value <> "" Then
-                    toplamtutar = toplamtutar + (dataGridView1.Rows(i).Cells(5).Value - dataGridView1.Rows(i).Cells(6).Value)
+                    toplamtutar = toplamtutar + (dataGridView1.Rows(i).Cells(4).Value * dataGridView1.Rows(i).Cells(6).Value - dataGridView1.Rows(i).Cells(7).Value)
                 End If
             Next
             textBox2.Text = toplamtutar
             TextBox14.Text = toplamtutar
-            TextBox12.Text = toplamtutar + toplamtutar
+            TextBox12.Text = toplamtutar
         End If
 
     End Sub
@@ -229,7 +230,7 @@ Partial Public Class Form1
 
     Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button18.Click
         Try
-            For Each item As ListViewItem In ListView1.Items
+            For Each item As ListViewItem In ListView1.Items.Cast(Of ListViewItem)().ToList()
                 If rstclass.odemeiptali(item.Text) Then
 
                 End If
@@ -401,6 +402,10 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Supersc_NewSessionConnected(session As WebSocketSession) Handles Supersc.NewSessionConnected
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Action(Of WebSocketSession)(AddressOf Supersc_NewSessionConnected), session)
+            Return
+        End If
         Superscsession = session
         Try
             NotifyIcon1.Icon = My.Resources.yk_con
@@ -410,6 +415,10 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Supersc_SessionClosed(ByVal session As WebSocketSession, ByVal value As CloseReason) Handles Supersc.SessionClosed
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Action(Of WebSocketSession, CloseReason)(AddressOf Supersc_SessionClosed), session, value)
+            Return
+        End If
         Try
             NotifyIcon1.Icon = My.Resources.yk_off
         Catch
@@ -418,6 +427,10 @@ Partial Public Class Form1
 
     End Sub
     Private Sub Supersc_NewMessageReceived(ByVal session As WebSocketSession, ByVal value As String) Handles Supersc.NewMessageReceived
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Action(Of WebSocketSession, String)(AddressOf Supersc_NewMessageReceived), session, value)
+            Return
+        End If
 
         Try
             If Split(value, "|")(0) = "Start" Then
@@ -487,7 +500,7 @@ Partial Public Class Form1
                 rstclass.DigerOdeme(Split(value, "|")(2), Split(value, "|")(1), Split(value, "|")(3))
             End If
             If Split(value, "|")(0) = "Satiriptal" Then
-                If IsNumeric(satirnotex.Text) = False Then Exit Sub
+                If IsNumeric(Split(value, "|")(1)) = False Then Exit Sub
                 rstclass.Satiriptal(Split(value, "|")(1))
             End If
             If Split(value, "|")(0) = "Odemeiptal" Then
@@ -500,6 +513,8 @@ Partial Public Class Form1
                     End If
 
                 Catch
+                    ErrorLog("13:" + Err.Description)
+                    Superscsession.Send("Message|" + Split(value, "|")(1) + "Nolu Ödeme İptal Eilemedi." + "|")
                 End Try
             End If
         Catch

@@ -28,6 +28,7 @@ Partial Public Class Form1
 
         Catch
             ErrorLog("8:" & Err.Description)
+            Superscsession.Send("Message|" & Err.Description & "|")
         End Try
     End Sub
     Sub fatsatis(ByVal data As String)
@@ -55,6 +56,7 @@ Partial Public Class Form1
 
         Catch
             ErrorLog("9:" & Err.Description)
+            Superscsession.Send("Message|" & Err.Description & "|")
         End Try
     End Sub
     Sub CariHesapTahsilat(ByVal data As String)

@@ -31,7 +31,8 @@ Partial Public Class Form1
 
     Private Sub Form1_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         ' Turns off the exception WinForms raises when a control is touched from a thread other
-        ' than the one that created it. The rstclass handlers below write to controls directly.
+        ' than the one that created it. The socket server's events are passed on to this window's
+        ' thread (Supersc_... handlers), so the rstclass handlers below write to controls from it.
         Form1.CheckForIllegalCrossThreadCalls = False
         rstclass.DllKey = "YOUR_DLL_KEY"
         '---BASVURU FORMUNDAN ALACAGINIZ UNIXTIME KEY 30 HANELI SAYI OLMAK ZORUNDADIR----
@@ -377,7 +378,7 @@ Partial Public Class Form1
             listBox3.Items.Add(rstclass.BankaListe(i))
         Next
         NotifyIcon1.Icon = My.Resources.yk_on
-        listBox3.SelectedIndex = 0
+        If listBox3.Items.Count > 0 Then listBox3.SelectedIndex = 0
         Return True
 
     End Function

@@ -44,9 +44,13 @@ Public MustInherit Class FormTest
         Return Find(Of ListBox)("listBox1").Items.Cast(Of Object)().Select(Function(m) m.ToString()).ToArray()
     End Function
 
+    Protected Function Rst() As RstPairingClass
+        Return CType(GetType(Form1).GetProperty("rstclass", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), RstPairingClass)
+    End Function
+
     ''' <summary>Steps behind the licence: the test's own call sets the class's own key, then starts again.</summary>
     Protected Sub Unlock()
-        Dim rstclass As RstPairingClass = CType(GetType(Form1).GetProperty("rstclass", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), RstPairingClass)
+        Dim rstclass As RstPairingClass = Rst()
         rstclass.DllKey = rstclass.Kkkkkk
         rstclass.Start()
     End Sub

@@ -66,6 +66,18 @@ Public Class ScreenTests
         AnswerInvoice("Button1")
         Click("Button14")
         Assert.Contains("<FaturaTamam>", Messages())
+        ' The lines' total: 1 x 1,5 + 2 x 2,5.
+        Assert.Equal("6,5", Text("TextBox14"))
+        Assert.Equal("6,5", Text("TextBox12"))
+        ' Paid with change and cleared, the next invoice sale shows its own total.
+        SetText("TextBox12", "10")
+        Click("button3")
+        Click("Button7")
+        SetText("TextBox9", "7,5")
+        Click("Button5")
+        AnswerInvoice("Button1")
+        Click("Button14")
+        Assert.Equal("7,5", Text("TextBox14"))
         Click("Button6")
     End Sub
 

@@ -57,7 +57,10 @@ Public Class SocketTests
     Public Sub Esleme_SendsTheListsOrAnError()
         Unlock()
         Ask("esleme|0", "AlertMessage|Cihaz Seçilmedi.|")
+        Dim threads As New List(Of Integer)
+        AddHandler Rst().MesajEvent, Sub(m) threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
         Dim lists As String() = Ask("esleme|1", "EslemeOk|")
+        Assert.Equal({Threading.Thread.CurrentThread.ManagedThreadId}, threads.Distinct())
         Assert.Contains("DepartmanList|1  Kdv= % 1.00|", lists)
         Assert.Contains("BankaList|ORNEK BANK  #10#1001#1#1#TYPE_ODEME#|", lists)
     End Sub
