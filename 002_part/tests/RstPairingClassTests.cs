@@ -108,6 +108,9 @@ public class SaleTests
         Assert.Equal(400u, r.Ticket.TotalReceiptPayment);
         r.Sell(1);
         Assert.Equal(receipt + 1, r.Ticket.FNo);
+        // Cash over the total is change, not a remainder.
+        Assert.True(r.Rst.Nakit(5));
+        Assert.Contains(r.Messages, m => m.EndsWith("CASHBACK : 4,00 TL"));
     }
 
     [Fact]

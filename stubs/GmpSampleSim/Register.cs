@@ -139,6 +139,7 @@ namespace GmpSampleSim
             {
                 ticketType = t.Type, FNo = FNo, ZNo = ZNo, EJNo = EJNo, szTicketDate = t.Date, szTicketTime = t.Time,
                 TotalReceiptAmount = t.Total, TotalReceiptPayment = t.Paid, totalNumberOfPayments = t.Payments.Count,
+                CashBackAmount = t.Paid > t.Total ? t.Paid - t.Total : 0,
             };
             t.Payments.CopyTo(ticket.stPayment);
             return ticket;
