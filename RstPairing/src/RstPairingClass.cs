@@ -387,8 +387,7 @@ public class RstPairingClass
         // instead of being closed.
         if (returnCode == (uint)EGmpLLErrReturnValues.GMP_ERR_BUSY_OTHER_TRX)
         {
-            uint tmp=OnBnClickedButtonVoidAll();
-            if (tmp == 9999991)
+            if (VoidAll() == 9999991)
             {
                 returnCode = ReloadTransaction();
                 askstatus = 1;
@@ -509,7 +508,7 @@ public class RstPairingClass
     /// on any void failure, or the close error code. Callers test for 9999991, not for the
     /// individual device codes.
     /// </summary>
-    private uint OnBnClickedButtonVoidAll()
+    private uint VoidAll()
     {
         uint retCode = (uint)EGmpLLErrReturnValues.GMP_OK;
         ST_TICKET stTicket = new ST_TICKET();
@@ -682,11 +681,9 @@ public class RstPairingClass
     public string Satiriptal(int satirno)
     {
         string retval="";
-        int iteminddex;
         uint returnCode;
         ST_TICKET stTicket = new ST_TICKET();
-        iteminddex = Convert.ToInt32(satirno);
-        if(iteminddex == 0)
+        if(satirno == 0)
         {
             MesajEvent("Satır No 1'den Başlamalıdır");
             retval = "Satır No 1'den Başlamalıdır";
@@ -694,14 +691,14 @@ public class RstPairingClass
         }
 
         ulong selectedValues = 1;
-        returnCode = Json_GMPSmartDLL.FP3_VoidItem(CurrentInterface, GetTransactionHandle(CurrentInterface), (ushort)(iteminddex-1), selectedValues, 0,
+        returnCode = Json_GMPSmartDLL.FP3_VoidItem(CurrentInterface, GetTransactionHandle(CurrentInterface), (ushort)(satirno-1), selectedValues, 0,
                                                               ref stTicket, 500000);
         Logkayit("FP3_VoidItem: " + returnCode.ToString() + " >>>> Satiriptal");
         if (returnCode != (uint)EGmpLLErrReturnValues.GMP_OK)
         {
             HandleErrorCode("9", returnCode);
-            MesajEvent(Convert.ToString(iteminddex) + " Nolu Satır İptal Edilemedi");
-            retval = Convert.ToString(iteminddex) + " Nolu Satır İptal Edilemedi";
+            MesajEvent(Convert.ToString(satirno) + " Nolu Satır İptal Edilemedi");
+            retval = Convert.ToString(satirno) + " Nolu Satır İptal Edilemedi";
 
             return retval;
         }
@@ -777,8 +774,8 @@ public class RstPairingClass
                 MesajEvent("DepartmentSale" +UBarkod.ToString() + " - " + row["urunack"].ToString() + " - " + ((int)row["dep"]).ToString() + " - " + Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])).ToString() + " - " + ((byte)row["birim"]).ToString() + " - " + TutarDoubletoUint32Tostring((double)row["fiyat"]) + " - " + row["indirimack"].ToString() + " - " + TutarDoubletoUint32Tostring((double)row["indirim"]));
                 // Rows are sent in table order, one device call each. A false result leaves
                 // earlier lines on the device receipt and sets satisiptalbool.
-                bool boo = DepartmentSale(UBarkod, row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(),TutarDoubletoUint32Tostring((double)row["indirim"]));
-                if (boo == false)
+                bool lineSold = DepartmentSale(UBarkod, row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(),TutarDoubletoUint32Tostring((double)row["indirim"]));
+                if (lineSold == false)
                 {
                    satisiptalbool = true;
                    MesajEvent("Satış Durduruldu." + HataMesaji);
@@ -952,8 +949,8 @@ public class RstPairingClass
                 }
                 // Same per-row conversion as SatisGonder. The first failing line stops the loop
                 // and leaves the lines already sold on the open receipt.
-                bool boo = DepartmentSale(UBarkod,row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(), TutarDoubletoUint32Tostring((double)row["indirim"]));
-                if (boo == false)
+                bool lineSold = DepartmentSale(UBarkod,row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(), TutarDoubletoUint32Tostring((double)row["indirim"]));
+                if (lineSold == false)
                 {
                     satisiptalbool = true;
                     MesajEvent("Fatura Satış Durduruldu.3" + HataMesaji);
@@ -1001,7 +998,7 @@ public class RstPairingClass
     public bool Satisiptal()
     {
         MesajEvent("Geçerli Fişler İptal Ediliyor.");
-        if (OnBnClickedButtonVoidAll() == 0)
+        if (VoidAll() == 0)
         {
             satisiptalbool = false;
             FisiptalEvent();
@@ -2280,7 +2277,7 @@ public class RstPairingClass
     /// Always raises OdemeBilgileriEvent, with an empty table when nothing is listed. It lists only
     /// payments with a positive original amount and flags 0.
     /// </summary>
-    private void odemelistesi(ST_TICKET m_stTicket1)
+    private void odemelistesi(ST_TICKET stTicket)
     {
         uint returnCode;
         System.Data.DataTable TodemeData = new System.Data.DataTable();
@@ -2300,15 +2297,15 @@ public class RstPairingClass
         TodemeData.Columns.Add("TERMINALID");
         TodemeData.Columns.Add("ISYERINO");
         
-        int ic = 0;
+        int hasPayment = 0;
 
         // The catch also covers null payment entries and a count past the array, and reports an
         // empty list.
         try
         {
-            for (int i = 0; i < m_stTicket1.totalNumberOfPayments; i++)
+            for (int i = 0; i < stTicket.totalNumberOfPayments; i++)
             {
-                if (m_stTicket1.stPayment[i].orgAmount != 0) ic = 1;
+                if (stTicket.stPayment[i].orgAmount != 0) hasPayment = 1;
             }
         }
         catch
@@ -2316,14 +2313,14 @@ public class RstPairingClass
             OdemeBilgileriEvent(TodemeData);
             return;
         }
-        if (ic == 0)
+        if (hasPayment == 0)
         {
             OdemeBilgileriEvent(TodemeData);
             return;
         }
 
         // A fully paid receipt shows an empty list, so no device read is done.
-        if (m_stTicket1.TotalReceiptAmount == m_stTicket1.TotalReceiptPayment)
+        if (stTicket.TotalReceiptAmount == stTicket.TotalReceiptPayment)
         {
             OdemeBilgileriEvent(TodemeData);
 
@@ -2332,36 +2329,36 @@ public class RstPairingClass
         // The ticket is read again from the device before listing. The list reflects the device
         // state, not only the ticket that was passed in.
         returnCode = Json_GMPSmartDLL.FP3_GetTicket(CurrentInterface, GetTransactionHandle(CurrentInterface),
-                                         ref m_stTicket1, 500000); Logkayit("FP3_GetTicket: " + returnCode.ToString() + " >>>> Ödeme listesi Al");
+                                         ref stTicket, 500000); Logkayit("FP3_GetTicket: " + returnCode.ToString() + " >>>> Ödeme listesi Al");
         if (returnCode != (uint)EGmpLLErrReturnValues.GMP_OK)
         {
             HandleErrorCode("30", returnCode);
             OdemeBilgileriEvent(TodemeData);
             return;
         }
-        for (int i = 0; i < m_stTicket1.totalNumberOfPayments; i++)
+        for (int i = 0; i < stTicket.totalNumberOfPayments; i++)
         {
-            if (m_stTicket1.stPayment[i].orgAmount > 0 && m_stTicket1.stPayment[i].flags == 0)
+            if (stTicket.stPayment[i].orgAmount > 0 && stTicket.stPayment[i].flags == 0)
             {
                 DataRow newrow = TodemeData.NewRow();
                 newrow["NO"]=i;
-                newrow["ODEMETIPI"] = (GetPaymentTypeName(m_stTicket1.stPayment[i].typeOfPayment));
-                newrow["ODEMEACK"] =(GetPaymentSubtypeName(m_stTicket1.stPayment[i].subtypeOfPayment));
-                newrow["FLAG"]= (m_stTicket1.stPayment[i].flags.ToString());
-                newrow["TARIH"]=(numerictotarih(m_stTicket1.stPayment[i].dateOfPayment));
-                newrow["GERCEKTUTAR"]=(FormatUintToDoubleString(m_stTicket1.stPayment[i].orgAmount));
-                newrow["ISLEMTUTARI"]=(FormatUintToDoubleString(m_stTicket1.stPayment[i].payAmount));
-                newrow["DOVIZ"] = (m_stTicket1.stPayment[i].cashBackAmountInTL);
+                newrow["ODEMETIPI"] = (GetPaymentTypeName(stTicket.stPayment[i].typeOfPayment));
+                newrow["ODEMEACK"] =(GetPaymentSubtypeName(stTicket.stPayment[i].subtypeOfPayment));
+                newrow["FLAG"]= (stTicket.stPayment[i].flags.ToString());
+                newrow["TARIH"]=(numerictotarih(stTicket.stPayment[i].dateOfPayment));
+                newrow["GERCEKTUTAR"]=(FormatUintToDoubleString(stTicket.stPayment[i].orgAmount));
+                newrow["ISLEMTUTARI"]=(FormatUintToDoubleString(stTicket.stPayment[i].payAmount));
+                newrow["DOVIZ"] = (stTicket.stPayment[i].cashBackAmountInTL);
 
-                if (m_stTicket1.stPayment[i].stBankPayment.bankName.ToString() != "")
+                if (stTicket.stPayment[i].stBankPayment.bankName.ToString() != "")
                 {
-                    newrow["BANKA"] = (m_stTicket1.stPayment[i].stBankPayment.bankName.ToString());
-                    newrow["CARD"] = (m_stTicket1.stPayment[i].stBankPayment.stCard.holderName);
-                    newrow["BANKAID"] = (m_stTicket1.stPayment[i].stBankPayment.bankBkmId.ToString());
-                    newrow["BATCHNO"] = (m_stTicket1.stPayment[i].stBankPayment.batchNo.ToString());
-                    newrow["STANNO"] = (m_stTicket1.stPayment[i].stBankPayment.stan.ToString());
-                    newrow["TERMINALID"] = (m_stTicket1.stPayment[i].stBankPayment.terminalId.ToString());
-                    newrow["ISYERINO"] = (m_stTicket1.stPayment[i].stBankPayment.merchantId.ToString());
+                    newrow["BANKA"] = (stTicket.stPayment[i].stBankPayment.bankName.ToString());
+                    newrow["CARD"] = (stTicket.stPayment[i].stBankPayment.stCard.holderName);
+                    newrow["BANKAID"] = (stTicket.stPayment[i].stBankPayment.bankBkmId.ToString());
+                    newrow["BATCHNO"] = (stTicket.stPayment[i].stBankPayment.batchNo.ToString());
+                    newrow["STANNO"] = (stTicket.stPayment[i].stBankPayment.stan.ToString());
+                    newrow["TERMINALID"] = (stTicket.stPayment[i].stBankPayment.terminalId.ToString());
+                    newrow["ISYERINO"] = (stTicket.stPayment[i].stBankPayment.merchantId.ToString());
                 }
                 TodemeData.Rows.Add(newrow);
             }
