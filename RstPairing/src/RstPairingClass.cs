@@ -251,11 +251,11 @@ public class RstPairingClass
         Logkayit("GMP_GetDllVersion: " + retval.ToString()+" >>>> Start");
         if (retval != 0)
         {
-            MesajEvent( "Uyumsuz DLL Sürümü: " + "1602030800" + " Sürüm Bulundu : " + GMP_Tools.SetEncoding(m_dllVersion).ToString()); ;
+            MesajEvent( "Uyumsuz DLL Sürümü: " + "1602030800" + " Sürüm Bulundu : " + GMP_Tools.SetEncoding(m_dllVersion));
         }
         else if (String.Compare(GMP_Tools.SetEncoding(m_dllVersion), "1602030800") < 0)
         {
-            MesajEvent( "Uyumsuz DLL Sürümü: " + "1602030800" + " Sürüm Bulundu : " + GMP_Tools.SetEncoding(m_dllVersion).ToString()); ;
+            MesajEvent( "Uyumsuz DLL Sürümü: " + "1602030800" + " Sürüm Bulundu : " + GMP_Tools.SetEncoding(m_dllVersion));
         }
         // At most 20 interfaces are listed.
         uint[] pInterfaceHandleList = new uint[20];
@@ -407,7 +407,7 @@ public class RstPairingClass
                 returnCode = GMPSmartDLL.FP3_Close(CurrentInterface, trxHandle, 500000);
                 Logkayit("FP3_Close: " + returnCode.ToString() + " >>>> Esleme");
 
-                if (returnCode == (uint)(uint)EGmpLLErrReturnValues.GMP_OK) DeleteTrxHandles(CurrentInterface, trxHandle);
+                if (returnCode == (uint)EGmpLLErrReturnValues.GMP_OK) DeleteTrxHandles(CurrentInterface, trxHandle);
 
                 ClearTransactionUniqueId(CurrentInterface);
             }
@@ -445,13 +445,13 @@ public class RstPairingClass
     public void HandleErrorCode(String typeno, uint errorCode)
     {
         HataMesaji = "";
-        if (errorCode.ToString() == "61472")
+        if (errorCode == 61472)
         {
             CihazEsleme = false;
             HataMesaji = " Eşleme Yapılmamış";
             MesajEvent("Eşleme Yapılmamış");
         }
-        if (errorCode.ToString() == "61467")
+        if (errorCode == 61467)
         {
             CihazEsleme = false;
             HataMesaji = " Eşleme Yapılmamış";
@@ -564,15 +564,11 @@ public class RstPairingClass
             {
                 int countAmount = Convert.ToInt32(textAmount.Substring(0, textAmount.IndexOf('X')));
                 int parseIndex = textAmount.IndexOf('X');
-                string parseAmount = Convert.ToString(textAmount.Substring(parseIndex + 1));
-                int totalAmount = Convert.ToInt32(parseAmount);
-                amount = totalAmount;
+                amount = Convert.ToInt32(textAmount.Substring(parseIndex + 1));
             }
             else
             {
-                string strAmount = Convert.ToString(textAmount);
-                int totalAmount = Convert.ToInt32(strAmount);
-                amount = totalAmount;
+                amount = Convert.ToInt32(textAmount);
             }
         }
         return amount;
@@ -771,7 +767,7 @@ public class RstPairingClass
                 }
                 // Quantity and prices go through TutarDoubletoUint32Tostring and are always in
                 // hundredths: 2.5 units are sent as 250.
-                MesajEvent("DepartmentSale" +UBarkod.ToString() + " - " + row["urunack"].ToString() + " - " + ((int)row["dep"]).ToString() + " - " + Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])).ToString() + " - " + ((byte)row["birim"]).ToString() + " - " + TutarDoubletoUint32Tostring((double)row["fiyat"]) + " - " + row["indirimack"].ToString() + " - " + TutarDoubletoUint32Tostring((double)row["indirim"]));
+                MesajEvent("DepartmentSale" +UBarkod + " - " + row["urunack"].ToString() + " - " + ((int)row["dep"]).ToString() + " - " + Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])).ToString() + " - " + ((byte)row["birim"]).ToString() + " - " + TutarDoubletoUint32Tostring((double)row["fiyat"]) + " - " + row["indirimack"].ToString() + " - " + TutarDoubletoUint32Tostring((double)row["indirim"]));
                 // Rows are sent in table order, one device call each. A false result leaves
                 // earlier lines on the device receipt and sets satisiptalbool.
                 bool lineSold = DepartmentSale(UBarkod, row["urunack"].ToString(), (int)row["dep"], Convert.ToUInt32(TutarDoubletoUint32Tostring((double)row["miktar"])), (byte)row["birim"], TutarDoubletoUint32Tostring((double)row["fiyat"]), row["indirimack"].ToString(),TutarDoubletoUint32Tostring((double)row["indirim"]));
@@ -1011,8 +1007,6 @@ public class RstPairingClass
     {
         uint returnCode;
         ushort currency = (ushort)ECurrency.CURRENCY_TL;
-        uint unitCount = miktar;
-        byte unitType = birim;
 
         ST_TICKET stTicket = new ST_TICKET();
         ST_ITEM stItem = new ST_ITEM();
@@ -1027,8 +1021,8 @@ public class RstPairingClass
         // fiyat comes in as hundredths text, so 12.50 arrives as "1250".
         stItem.amount = (uint)getAmount(fiyat);
         stItem.currency = currency;
-        stItem.count = unitCount;
-        stItem.unitType = unitType;
+        stItem.count = miktar;
+        stItem.unitType = birim;
 
         stItem.pluPriceIndex = 0;
         // miktar comes in as hundredths too, so 2.5 units arrive as 250.
@@ -1177,7 +1171,7 @@ public class RstPairingClass
         // The apps are fetched again only to confirm at least one exists. The bank itself comes
         // from the list stored by BankaAl.
         returnCode = Json_GMPSmartDLL.FP3_GetPaymentApplicationInfo(CurrentInterface, ref retVal, ref numPaymentApps,
-                              ref stPaymentApplicationInfo, 24); Logkayit("FP3_GetPaymentApplicationInfo: " + returnCode.ToString() + " >>>> Kredi İşlemi");
+                              ref stPaymentApplicationInfo, stPaymentApplicationInfo.Length); Logkayit("FP3_GetPaymentApplicationInfo: " + returnCode.ToString() + " >>>> Kredi İşlemi");
         if (returnCode != (uint)EGmpLLErrReturnValues.GMP_OK)
             HandleErrorCode("19", returnCode);
         else if (numPaymentApps == 0)
@@ -1363,12 +1357,6 @@ public class RstPairingClass
             stPaymentRequest[i] = new ST_PAYMENT_REQUEST();
         }
 
-        // ticketAmount was already set above. This repeat gives the same value.
-        if (nakittutar > 0)
-        {
-            ticketAmount = (uint)getAmount(TutarDoubletoUint32Tostring(nakittutar));
-        }
-
         stPaymentRequest[0].typeOfPayment = m_PaymentType;
         stPaymentRequest[0].subtypeOfPayment = (uint)EPaymentSubtypes.PAYMENT_SUBTYPE_PROCESS_ON_POS;
         stPaymentRequest[0].payAmount = ticketAmount;
@@ -1449,7 +1437,7 @@ public class RstPairingClass
     /// </summary>
     private uint GetPayment(ST_PAYMENT_REQUEST[] stPaymentRequest, int numberOfPayments)
     {
-        MesajEvent("GetPayment-Start".ToString());
+        MesajEvent("GetPayment-Start");
         uint returnCode;
         ST_TICKET stTicket = new ST_TICKET();
         returnCode = Json_GMPSmartDLL.FP3_Payment(CurrentInterface, GetTransactionHandle(CurrentInterface), ref stPaymentRequest[0],
@@ -1458,7 +1446,7 @@ public class RstPairingClass
         if (returnCode != (uint)EGmpLLErrReturnValues.GMP_OK)
         {
             HandleErrorCode("GetPayment", returnCode);
-            MesajEvent("-Odemevazgec-".ToString());
+            MesajEvent("-Odemevazgec-");
             return returnCode;
         }
         String strodemlist = "";
@@ -1484,17 +1472,17 @@ public class RstPairingClass
         }
         
        
-        MesajEvent("-odemeler-<0>".ToString() + strodemlist + "<0>".ToString());
-        MesajEvent("OKC retcode= ".ToString() + Convert.ToString(returnCode));
+        MesajEvent("-odemeler-<0>" + strodemlist + "<0>");
+        MesajEvent("OKC retcode= " + Convert.ToString(returnCode));
         if (returnCode == (uint)EGmpLLErrReturnValues.GMP_OK)
         {
-            MesajEvent("-OdemeOk-".ToString()+ GetPaymentTypeName(stPaymentRequest[0].typeOfPayment).ToString()+"-".ToString()+ FormatUintToDoubleString(stPaymentRequest[0].payAmount).ToString() + "-".ToString() +stPaymentRequest[0].bankBkmId.ToString()+"-".ToString());
+            MesajEvent("-OdemeOk-"+ GetPaymentTypeName(stPaymentRequest[0].typeOfPayment)+"-"+ FormatUintToDoubleString(stPaymentRequest[0].payAmount) + "-" +stPaymentRequest[0].bankBkmId.ToString()+"-");
         }
         
         // The amount due includes KatkiPayiAmount. Cashier-advance and invoice totals replace it
         // below.
         uint _TicketAmount = stTicket.TotalReceiptAmount + stTicket.KatkiPayiAmount;
-        MesajEvent("OKC TotalReceiptPayment= ".ToString() + Convert.ToString(stTicket.TotalReceiptPayment) + " TicketAmount= ".ToString() + Convert.ToString(_TicketAmount));
+        MesajEvent("OKC TotalReceiptPayment= " + Convert.ToString(stTicket.TotalReceiptPayment) + " TicketAmount= " + Convert.ToString(_TicketAmount));
         string PaymentResponseMessage = "";
         switch (returnCode)
         {
@@ -1863,7 +1851,7 @@ public class RstPairingClass
         uint returnCode;
 
         returnCode = Json_GMPSmartDLL.FP3_GetPaymentApplicationInfo(CurrentInterface, ref retVal, ref numPaymentApps,
-                                       ref stPaymentApplicationInfo, 24); Logkayit("FP3_GetPaymentApplicationInfo: " + returnCode.ToString() + " >>>> Banka Bilgileri Listesi");
+                                       ref stPaymentApplicationInfo, stPaymentApplicationInfo.Length); Logkayit("FP3_GetPaymentApplicationInfo: " + returnCode.ToString() + " >>>> Banka Bilgileri Listesi");
         if (returnCode != (uint)EGmpLLErrReturnValues.GMP_OK)
         {
             mesajyaz("FP3_GetPaymentApplicationInfo :", returnCode);
@@ -1915,10 +1903,8 @@ public class RstPairingClass
     {
         uint returnCode;
         ushort numOfBankResp = 0;
-        ushort k = 0;
-        k = Bankaid;
         ST_MULTIPLE_BANK_RESPONSE[] stBankResponse = new ST_MULTIPLE_BANK_RESPONSE[24];
-        returnCode = Json_GMPSmartDLL.FP3_FunctionBankingBatch(CurrentInterface, k, ref numOfBankResp, ref stBankResponse, 120000); Logkayit("FP3_FunctionBankingBatch: " + returnCode.ToString() + " >>>> Banka Gün Sonu");
+        returnCode = Json_GMPSmartDLL.FP3_FunctionBankingBatch(CurrentInterface, Bankaid, ref numOfBankResp, ref stBankResponse, 120000); Logkayit("FP3_FunctionBankingBatch: " + returnCode.ToString() + " >>>> Banka Gün Sonu");
         HandleErrorCode("24", returnCode);
     }
 
@@ -1948,7 +1934,7 @@ public class RstPairingClass
         stPaymentRequest.payAmountCurrencyCode = (ushort)ECurrency.CURRENCY_TL;
 
         returnCode = Json_GMPSmartDLL.FP3_GetPaymentApplicationInfo(CurrentInterface, ref retVal, ref numPaymentApps,
-                                                                  ref stPaymentApplicationInfo, 24); Logkayit("FP3_GetPaymentApplicationInfo: " + returnCode.ToString() + " >>>> Banka İade");
+                                                                  ref stPaymentApplicationInfo, stPaymentApplicationInfo.Length); Logkayit("FP3_GetPaymentApplicationInfo: " + returnCode.ToString() + " >>>> Banka İade");
 
         if (returnCode != (uint)EGmpLLErrReturnValues.GMP_OK)
         {
@@ -2036,7 +2022,6 @@ public class RstPairingClass
                 funcParams.finish.date.month = (byte)dateValue2.Month;
                 funcParams.finish.date.year = Convert.ToByte(dateValue2.Year.ToString().Substring(2, 2));
             }
-            ST_Z_REPORT Zreport = new ST_Z_REPORT();
 
             returnCode = Json_GMPSmartDLL.FP3_FunctionReports(CurrentInterface, (byte)ReportParameter.INITIEREN_OR_LAST_TOTALS, ref funcParams, 120000); Logkayit("FP3_FunctionReports: " + returnCode.ToString() + " >>>> ZRapor");
             if (returnCode == (uint)EGmpLLErrReturnValues.GMP_OK)
@@ -2065,7 +2050,6 @@ public class RstPairingClass
                 funcParams.finish.date.month = (byte)dateValue2.Month;
                 funcParams.finish.date.year = Convert.ToByte(dateValue2.Year.ToString().Substring(2, 2));
             }
-            ST_Z_REPORT Zreport = new ST_Z_REPORT();
 
             returnCode = Json_GMPSmartDLL.FP3_FunctionReports(CurrentInterface, (byte)ReportParameter.TOTALS, ref funcParams, 120000); Logkayit("FP3_FunctionReports: " + returnCode.ToString() + " >>>> XRapor");
             if (returnCode == (uint)EGmpLLErrReturnValues.GMP_OK)
@@ -2100,22 +2084,16 @@ public class RstPairingClass
         if (tip == "BankaGunSonuRapor")
         {
             uint returnCode;
-            ST_FUNCTION_PARAMETERS funcParams = new ST_FUNCTION_PARAMETERS();
-            funcParams.Password.supervisor = password;
 
             ushort numOfBankResp = 0;
-            ushort k = 0;
-            k = Convert.ToUInt16(pars[6]);
             ST_MULTIPLE_BANK_RESPONSE[] stBankResponse = new ST_MULTIPLE_BANK_RESPONSE[24];
-            returnCode = Json_GMPSmartDLL.FP3_FunctionBankingBatch(CurrentInterface, k, ref numOfBankResp, ref stBankResponse, 120000); Logkayit("FP3_FunctionBankingBatch: " + returnCode.ToString() + " >>>> BankaGunSonuRapor");
+            returnCode = Json_GMPSmartDLL.FP3_FunctionBankingBatch(CurrentInterface, Convert.ToUInt16(pars[6]), ref numOfBankResp, ref stBankResponse, 120000); Logkayit("FP3_FunctionBankingBatch: " + returnCode.ToString() + " >>>> BankaGunSonuRapor");
             HandleErrorCode("24", returnCode);
         }
 
         else if (tip == "OkcParametreYukle")
         {
             uint returnCode;
-            ST_FUNCTION_PARAMETERS funcParams = new ST_FUNCTION_PARAMETERS();
-            funcParams.Password.supervisor = password;
 
             returnCode = GMPSmartDLL.FP3_FunctionEcrParameter(CurrentInterface, 120000); Logkayit("FP3_FunctionBankingBatch: " + returnCode.ToString() + " >>>> OkcParametreYukle");
         HandleErrorCode("24", returnCode);
@@ -2132,8 +2110,6 @@ public class RstPairingClass
         else if (tip == "BankaParametreYukle")
         {
             uint returnCode;
-            ST_FUNCTION_PARAMETERS funcParams = new ST_FUNCTION_PARAMETERS();
-            funcParams.Password.supervisor = password;
 
             returnCode = GMPSmartDLL.FP3_FunctionBankingParameter(CurrentInterface, 120000); Logkayit("FP3_FunctionBankingBatch: " + returnCode.ToString() + " >>>> BankaParametreYukle");
             HandleErrorCode("24", returnCode);
@@ -2188,7 +2164,6 @@ public class RstPairingClass
                 funcParams.finish.date.month = (byte)dateValue2.Month;
                 funcParams.finish.date.year = Convert.ToByte(dateValue2.Year.ToString().Substring(2, 2));
             }
-            ST_Z_REPORT Zreport = new ST_Z_REPORT();
 
             returnCode = Json_GMPSmartDLL.FP3_FunctionReports(CurrentInterface, (byte)ReportParameter.FINANCIAL, ref funcParams, 120000); Logkayit("FP3_FunctionReports: " + returnCode.ToString() + " >>>> MaliRapor");
             if (returnCode == (uint)EGmpLLErrReturnValues.GMP_OK)
@@ -2216,7 +2191,6 @@ public class RstPairingClass
                 funcParams.finish.date.month = (byte)dateValue2.Month;
                 funcParams.finish.date.year = Convert.ToByte(dateValue2.Year.ToString().Substring(2, 2));
             }
-            ST_Z_REPORT Zreport = new ST_Z_REPORT();
 
             returnCode = Json_GMPSmartDLL.FP3_FunctionReports(CurrentInterface, (byte)ReportParameter.WITHOUT_RESET_FINANCIAL, ref funcParams, 120000); Logkayit("FP3_FunctionReports: " + returnCode.ToString() + " >>>> MaliKumulatifRapor");
             if (returnCode == (uint)EGmpLLErrReturnValues.GMP_OK)
@@ -2233,18 +2207,18 @@ public class RstPairingClass
     public bool odemeiptali(string odemeno)
     {
         uint returnCode;
-        int k;
+        int paymentIndex;
         ST_TICKET stTicket = new ST_TICKET();
 
         try
         {
-            k = Convert.ToInt16(odemeno);
+            paymentIndex = Convert.ToInt16(odemeno);
         }
         catch
         {
             return false;
         }
-        returnCode = Json_GMPSmartDLL.FP3_VoidPayment(CurrentInterface, GetTransactionHandle(CurrentInterface), (ushort)k, ref stTicket, 500000); Logkayit("FP3_VoidPayment: " + returnCode.ToString() + " >>>> Ödeme İptali");
+        returnCode = Json_GMPSmartDLL.FP3_VoidPayment(CurrentInterface, GetTransactionHandle(CurrentInterface), (ushort)paymentIndex, ref stTicket, 500000); Logkayit("FP3_VoidPayment: " + returnCode.ToString() + " >>>> Ödeme İptali");
 
         if (returnCode == (uint)EGmpLLErrReturnValues.GMP_ERR_PAYMENT_NOT_FOUND)
         {
@@ -2260,8 +2234,7 @@ public class RstPairingClass
         {
             // The same index is read back from the ticket returned by the void, to report the
             // voided payment's type and amount.
-            int i = Convert.ToInt32(odemeno);
-            MesajEvent("-OdemeiptalOk-" + GetPaymentTypeName(stTicket.stPayment[i].typeOfPayment) + "-" + FormatUintToDoubleString(stTicket.stPayment[i].payAmount) + "-" + stTicket.stPayment[i].stBankPayment.bankBkmId.ToString() + "-");
+            MesajEvent("-OdemeiptalOk-" + GetPaymentTypeName(stTicket.stPayment[paymentIndex].typeOfPayment) + "-" + FormatUintToDoubleString(stTicket.stPayment[paymentIndex].payAmount) + "-" + stTicket.stPayment[paymentIndex].stBankPayment.bankBkmId.ToString() + "-");
         }
 
         FisBilgileriEvent(stTicket);
@@ -2423,8 +2396,8 @@ public class RstPairingClass
     /// </summary>
     public bool VergiNoKontrol(string kno)
     {
-        if (kno.ToString().Length!=10) return false;
-        if (!kno.ToArray().All(n => Char.IsNumber(n))) return false;
+        if (kno.Length!=10) return false;
+        if (!kno.All(n => Char.IsNumber(n))) return false;
         int controlS = Convert.ToInt32(kno[9].ToString());
         int tempResult = 0;
         for (int v = 9; v >= 1; v--)
@@ -2459,8 +2432,6 @@ public class RstPairingClass
         {
             String appPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
             mDirOkciLogs = appPath + "\\RPOS_GMPDLL_" + DateTime.Now.ToShortDateString() + ".txt";
-
-            FileInfo iptFILE = new FileInfo(mDirOkciLogs);
 
             if (!System.IO.File.Exists(mDirOkciLogs))
             {
