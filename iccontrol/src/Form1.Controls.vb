@@ -1,5 +1,4 @@
 Imports System.Net.Sockets
-Imports iccontrol.RstPairingClass
 Imports System.Runtime.InteropServices
 Imports System.Xml.XPath
 Imports System.ComponentModel
@@ -34,7 +33,6 @@ Partial Public Class Form1
     Public Sub urunekle()
         Dim tutar As Double = TextBox9.Text
         Dim kdv As Double = TextBox10.Text
-        Dim kdvtutarı As Double = 0
         Dim miktar As Double = "20"
         Dim addnum As Integer = dataGridView1.Rows.Add()
         dataGridView1.Rows(addnum).Cells(0).Value = "1234567891234"
@@ -48,10 +46,6 @@ Partial Public Class Form1
         dataGridView1.Rows(addnum).Cells(8).Value = TextBox11.Text
     End Sub
     Public Sub urunekleilk()
-        Dim tutar As Double = TextBox9.Text
-        Dim kdv As Double = TextBox10.Text
-        Dim kdvtutarı As Double = 0
-        Dim miktar As Double = "18"
         Dim addnum As Integer = dataGridView1.Rows.Add()
         dataGridView1.Rows(addnum).Cells(0).Value = "1234567891234"
         dataGridView1.Rows(addnum).Cells(1).Value = "Urun1"

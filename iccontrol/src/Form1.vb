@@ -289,16 +289,16 @@ Partial Public Class Form1
             Return ""
         Else
             If mesajtip = RstPairingClass.MesajTipi.EvetHayir Then
-                ' Style 4 is Yes/No. "1" tells the device the question was confirmed.
-                If MsgBox(MesajStr, 4) = MsgBoxResult.Yes Then Return "1"
+                ' "1" tells the device the question was confirmed.
+                If MsgBox(MesajStr, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then Return "1"
             End If
 
             If mesajtip = RstPairingClass.MesajTipi.TamamCikis Then
-                ' Style 1 is OK/Cancel. Only OK returns "1".
-                If MsgBox(MesajStr, 1) = MsgBoxResult.Ok Then Return "1"
+                ' Only OK returns "1".
+                If MsgBox(MesajStr, MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then Return "1"
             End If
             ' An information-only message always returns "".
-            If mesajtip = RstPairingClass.MesajTipi.Tamam Then MsgBox(MesajStr, 0)
+            If mesajtip = RstPairingClass.MesajTipi.Tamam Then MsgBox(MesajStr, MsgBoxStyle.OkOnly)
             Return ""
         End If
     End Function
@@ -324,7 +324,7 @@ Partial Public Class Form1
             rstclass.Satisiptal()
         Else
             ' If the user answers No, the sale is neither cancelled nor invoiced.
-            If MsgBox("Fiş Limiti Aşıldı Faturalı İşleme Geçmek İstermisiniz.", 4) = MsgBoxResult.Yes Then
+            If MsgBox("Fiş Limiti Aşıldı Faturalı İşleme Geçmek İstermisiniz.", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 rstclass.Satisiptal()
                 faturaform.ShowDialog()
                 faturaform.Dispose()
@@ -387,10 +387,10 @@ Partial Public Class Form1
     ''' Socket counterpart of Esleme. Every outcome is reported to the client instead of through
     ''' message boxes.
     ''' </summary>
-    Function Eslemesocket(Interfacenumber1 As UInt32) As Boolean
+    Function Eslemesocket(Interfacenumber As UInt32) As Boolean
         Try
             ' Interface number 0 is treated as no device chosen, matching the UI path.
-            If Interfacenumber1 = 0 Then
+            If Interfacenumber = 0 Then
                 NotifyIcon1.Icon = My.Resources.yk_off
                 Superscsession.Send("EslemeError|")
                 Superscsession.Send("AlertMessage|Cihaz Seçilmedi.|")
@@ -399,7 +399,7 @@ Partial Public Class Form1
 
 
             '--Eğer burada bir baglantı bulursa SOCKETDE GONDERİR--
-            If rstclass.Esleme(Interfacenumber1) = False Then
+            If rstclass.Esleme(Interfacenumber) = False Then
                 NotifyIcon1.Icon = My.Resources.yk_off
                 Superscsession.Send("EslemeError|")
                 Superscsession.Send("AlertMessage|Eşleme yapılamadı.Cihaz Listesinden Yanlış COM Seçilmiş Olabilir.|")
