@@ -2440,7 +2440,7 @@ public class RstPairingClass
 
             System.IO.File.AppendAllText(mDirOkciLogs, Environment.NewLine + DateTime.Now.ToString() + ": " + log);
         }
-        catch (Exception ex)
+        catch
         {
         }
     }

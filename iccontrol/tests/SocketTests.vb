@@ -31,7 +31,7 @@ Public Class SocketTests
         Return seen.ToArray()
     End Function
 
-    Private Sub Pair()
+    Private Shadows Sub Pair()
         Unlock()
         Ask("esleme|1", "EslemeOk|")
     End Sub
